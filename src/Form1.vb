@@ -165,6 +165,7 @@ Public Class Form1
         Next iter
         p.DrawLine(Pens.Black, 0, 100, 300, 100)
         p.DrawLine(Pens.Black, 0, 0, 0, 200)
+        p.Dispose()
 
     End Sub
 
