@@ -24,7 +24,9 @@ Public Class Form1Tests
         Threading.Thread.Sleep(500)
         Dim box As Control = form.Controls("PictureBox1")
         Dim shot As New Bitmap(box.Width, box.Height)
-        Graphics.FromImage(shot).CopyFromScreen(box.PointToScreen(Point.Empty), Point.Empty, box.Size)
+        Using screen As Graphics = Graphics.FromImage(shot)
+            screen.CopyFromScreen(box.PointToScreen(Point.Empty), Point.Empty, box.Size)
+        End Using
         form.Close()
 
         Assert.Equal(Color.Black.ToArgb(), shot.GetPixel(150, 100).ToArgb())
