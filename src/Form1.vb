@@ -126,21 +126,21 @@ Public Class Form1
 
         Next iter
 
-        Dim KMIN As Single
-        Dim KMAX As Single
-        KMIN = HR(0)
-        KMAX = HR(0)
+        Dim HRMIN As Single
+        Dim HRMAX As Single
+        HRMIN = HR(0)
+        HRMAX = HR(0)
         For iter = 1 To 99
 
-            If HR(iter) < KMIN Then
+            If HR(iter) < HRMIN Then
 
-                KMIN = HR(iter)
+                HRMIN = HR(iter)
 
             End If
 
-            If HR(iter) > KMAX Then
+            If HR(iter) > HRMAX Then
 
-                KMAX = HR(iter)
+                HRMAX = HR(iter)
 
             End If
 
@@ -157,8 +157,8 @@ Public Class Form1
             X1 = 3 * iter
             X2 = 3 * (iter + 1)
 
-            y1 = 100 - 100 * (HR(iter) - KMIN) / (KMAX - KMIN)
-            y2 = 100 - 100 * (HR(iter + 1) - KMIN) / (KMAX - KMIN)
+            y1 = 100 - 100 * (HR(iter) - HRMIN) / (HRMAX - HRMIN)
+            y2 = 100 - 100 * (HR(iter + 1) - HRMIN) / (HRMAX - HRMIN)
 
             p.DrawLine(Pens.Red, X1, y1, X2, y2)
 
