@@ -26,7 +26,7 @@ Public Class Form1
 
         Dim KGRID(100) As Single
         Dim CGRID(100) As Single
-        Dim YGRID(100) As Single
+        Dim CPOLICY(100) As Single
 
         Dim obar(100) As Single
         Dim anew(100) As Single
@@ -46,7 +46,7 @@ Public Class Form1
 
         For t = 1 To 100
 
-            YGRID(t) = KGRID(t) ^ gam * obar(t) ^ (1 - gam)
+            CPOLICY(t) = KGRID(t) ^ gam * obar(t) ^ (1 - gam)
 
         Next t
 
@@ -54,9 +54,9 @@ Public Class Form1
 
             For t = 10 To 90
 
-                ' YGRID holds the consumption guess, so on the first pass all output is consumed
+                ' CPOLICY starts at output, so on the first pass all output is consumed
                 ' and knext equals KGRID(t).
-                knext = KGRID(t) + KGRID(t) ^ gam * obar(t) ^ (1 - gam) - YGRID(t)
+                knext = KGRID(t) + KGRID(t) ^ gam * obar(t) ^ (1 - gam) - CPOLICY(t)
 
                 ' Interpolation reads klow + 1, so knext / k must stay below 100.
                 kpos = knext / k
@@ -65,7 +65,7 @@ Public Class Form1
 
                 khigh = klow + 1
 
-                c = YGRID(klow) + (kpos - klow) * (YGRID(khigh) - YGRID(klow))
+                c = CPOLICY(klow) + (kpos - klow) * (CPOLICY(khigh) - CPOLICY(klow))
 
                 cobar = (obar(klow)) + (kpos - klow) * (obar(khigh) - obar(klow))
 
@@ -77,7 +77,7 @@ Public Class Form1
                 iobar = (1 - gam) * (KGRID(t) ^ gam) * (obar(t) ^ (-gam))
 
                 ' Labour comes from consumption equalling the wage iobar times leisure.
-                anew(t) = 1 - YGRID(t) / iobar
+                anew(t) = 1 - CPOLICY(t) / iobar
 
             Next t
 
@@ -85,7 +85,7 @@ Public Class Form1
 
             For t = 10 To 90
 
-                dum = dum + ((YGRID(t) - CGRID(t)) ^ 2) + ((obar(t) - anew(t)) ^ 2)
+                dum = dum + ((CPOLICY(t) - CGRID(t)) ^ 2) + ((obar(t) - anew(t)) ^ 2)
 
             Next t
 
@@ -93,7 +93,7 @@ Public Class Form1
             ' old guesses.
             For t = 10 To 90
 
-                YGRID(t) = CGRID(t)
+                CPOLICY(t) = CGRID(t)
 
                 obar(t) = anew(t)
 
@@ -118,7 +118,7 @@ Public Class Form1
             kpos = HK(iter) / k
             klow = Int(kpos)
             khigh = klow + 1
-            c = YGRID(klow) + (kpos - klow) * (YGRID(khigh) - YGRID(klow))
+            c = CPOLICY(klow) + (kpos - klow) * (CPOLICY(khigh) - CPOLICY(klow))
             dum = obar(klow) + (kpos - klow) * (obar(khigh) - obar(klow))
             HR(iter) = dum
             HC(iter) = c
